@@ -81,7 +81,7 @@ Public Class Form1
                 ' Evitar caché
                 client.Headers.Add("Cache-Control", "no-cache")
 
-                Dim json As String = Await client.DownloadStringTaskAsync("https://downloads.example/updates/version.json")
+                Dim json As String = Await client.DownloadStringTaskAsync(System.Configuration.ConfigurationManager.AppSettings("VersionJsonUrl"))
 
                 Dim match = System.Text.RegularExpressions.Regex.Match(json, """url""\s*:\s*""([^""]+)""")
                 If match.Success Then
