@@ -160,7 +160,8 @@ Public Class Form1
         scriptBuilder.AppendLine($"del /q ""{zipFilePath}""")
         scriptBuilder.AppendLine("(goto) 2>nul & del ""%~f0""") ' Autodestructivo total
 
-        File.WriteAllText(batFilePath, scriptBuilder.ToString())
+        ' cmd lee el batch en la página de códigos OEM
+        File.WriteAllText(batFilePath, scriptBuilder.ToString(), Encoding.GetEncoding(Globalization.CultureInfo.CurrentCulture.TextInfo.OEMCodePage))
 
         Dim psi As New ProcessStartInfo(batFilePath)
         psi.WindowStyle = ProcessWindowStyle.Hidden

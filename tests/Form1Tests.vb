@@ -167,7 +167,8 @@ Public Class Form1Tests
             {"/pkg/update.zip", package.ToArray()}})
 
         Assert.Equal("nueva versión", File.ReadAllText(Path.Combine(tempFolder, "LEEME.txt")))
-        Dim script = File.ReadAllLines(batFilePath)
+        ' cmd reads the script in the OEM code page, and the exe's folder has an accent (see RunTests)
+        Dim script = File.ReadAllLines(batFilePath, Encoding.GetEncoding(Globalization.CultureInfo.CurrentCulture.TextInfo.OEMCodePage))
         Assert.Contains($"xcopy /y /s /e ""{tempFolder}\*.*"" ""{Application.StartupPath}\""", script)
         Assert.Contains($"start """" ""{Path.Combine(Application.StartupPath, "Thanos.exe")}""", script)
         Assert.Contains($"rmdir /s /q ""{tempFolder}""", script)
