@@ -100,7 +100,7 @@ Public Class Form1Tests
                                     dialog.Close()
                                 Next
                             End Sub
-                        AddHandler form.FormClosed, Sub() dialogWatch.Dispose()
+                        AddHandler form.Disposed, Sub() dialogWatch.Dispose()
                         dialogWatch.Start()
                         Find(Of Button)(form, "btnUpdate").PerformClick()
                     End Sub)
