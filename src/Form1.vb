@@ -34,7 +34,7 @@ Public Class Form1
     End Sub
 
     '===============================================================================================
-    ' DIEÑO Y DRAG Y DROP
+    ' DISEÑO Y DRAG Y DROP
     '===============================================================================================
     Private Sub pnlTop_MouseMove(sender As Object, e As MouseEventArgs) Handles pnlTop.MouseMove, lblTitle.MouseMove
         If (e.Button = MouseButtons.Left) Then
